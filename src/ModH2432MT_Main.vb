@@ -211,6 +211,14 @@ Public Module ModH2432MT_Main
     Public gcolFＣＳＶ As Color = Color.Black
 
     Public Sub Main()
+        Call subObject_New()
+
+        Application.EnableVisualStyles()
+        Application.Run(New mFrmH2432MT)
+    End Sub
+
+    '共通クラス・マスタ・画面の生成（mFrmH2432MT_Load の前）
+    Public Sub subObject_New()
         gstrPGMID = "H2432MT"
         gobjCommDB = New ClsCommDB
         gobjTenpo = New ClsTENPO
@@ -230,9 +238,6 @@ Public Module ModH2432MT_Main
         gFrm集計明細 = New Frm集計明細
         gFrmプリント範囲 = New Frmプリント範囲
         gobj日付管理 = New Cls日付管理
-
-        Application.EnableVisualStyles()
-        Application.Run(New mFrmH2432MT)
     End Sub
 
     '店舗名称

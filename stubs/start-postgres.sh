@@ -1,7 +1,7 @@
 #!/usr/bin/env bash
 # Stand-in for the product's Oracle server: starts this machine's PostgreSQL and loads the
-# schema from src/SQL into the database that src/INI/初期設定.xml names (h2432mt).
-# Usage: stubs/start-postgres.sh [database]   (drops and reloads that database)
+# schema from src/SQL into the database that src/INI/初期設定.xml names (h2432mt), when that
+# database is not there yet. Usage: stubs/start-postgres.sh [database] [--reset]
 set -e
 here=$(cd "$(dirname "$0")/.." && pwd)
 db=${1:-h2432mt}
@@ -15,8 +15,9 @@ DO \$\$ BEGIN
     CREATE ROLE h2432mt LOGIN PASSWORD 'h2432mt';
   END IF;
 END \$\$;
-DROP DATABASE IF EXISTS $db;
-CREATE DATABASE $db OWNER h2432mt ENCODING 'UTF8' TEMPLATE template0;
 SQL
+[ "${2:-}" = --reset ] && su postgres -c "dropdb --if-exists $db"
+su postgres -c "psql -qAtc \"select 1 from pg_database where datname = '$db'\"" | grep -q 1 && { echo "PostgreSQL ready: database $db"; exit 0; }
+su postgres -c "createdb -O h2432mt -E UTF8 -T template0 $db"
 PGPASSWORD=h2432mt psql -q -h localhost -U h2432mt -d "$db" -v ON_ERROR_STOP=1 -f "$here/src/SQL/H2432MT.sql" >/dev/null
 echo "PostgreSQL ready: database $db"

@@ -1,0 +1,53 @@
+Option Strict Off
+Option Explicit On
+
+Imports System.IO
+
+' Issue 2: the start, through the host form's own Load.
+Public Class StartTests
+    Private ReadOnly mstrDefFile As String = IniPath & "H2432MT_大分類別商品管理表(シーズン別).xml"
+
+    <Fact>
+    Public Sub Load_opens_the_database_reads_the_switches_and_writes_then_reads_the_definition()
+        ClearData()
+        Sql("INSERT INTO SNAME VALUES (1, 999, 96, '総額', 1), (1, 999, 97, 'Z区分', 1), (1, 999, 308, '値引', 1)",
+            "UPDATE SYSTM SET HAJIME = 3, SIME = 20")
+        File.Delete(mstrDefFile)
+        OnUI(Sub() Load())
+        Assert.Equal(ConnectionState.Open, gobjCommDB.mcnnMate.State)
+        Assert.Equal(1, gintSORI_Type)
+        Assert.True(gblnBumonZkubnNot2)
+        Assert.Equal(1, gintUriNebki)
+        Assert.Equal(3, gint期首)
+        Assert.Equal(20, gint締日)
+        Assert.True(File.Exists(mstrDefFile))
+        Assert.Equal("大分類別商品管理表(シーズン別)", gHeaderTitle2)
+        Assert.Equal(1, gudt項目Data(1).mintFlag)
+
+        ' An existing definition is read back: 店舗 hidden, a printer named.
+        Dim strDef As String = File.ReadAllText(mstrDefFile, System.Text.Encoding.GetEncoding("Shift_JIS"))
+        strDef = strDef.Replace("Dummy,店舗コード*:   ,0001", "Dummy,店舗コード*:   ,0000").Replace("<Xmlプリンター />", "<Xmlプリンター>PDF</Xmlプリンター>")
+        File.WriteAllText(mstrDefFile, strDef, System.Text.Encoding.GetEncoding("Shift_JIS"))
+        Sql("DELETE FROM SNAME")
+        OnUI(Sub() Load())
+        Assert.Equal(0, gudt項目Data(1).mintFlag)
+        Assert.Equal("PDF", gstrPrinterNm)
+        Assert.Equal(0, gintSORI_Type)
+        Assert.False(gblnBumonZkubnNot2)
+    End Sub
+
+    <Fact>
+    Public Sub A_broken_definition_shows_message_90()
+        File.WriteAllText(mstrDefFile, "<XmlData><broken")
+        Dim strShown As String = Nothing
+        OnUI(Sub()
+                 WhenShown(Of Form)(Sub(f)
+                                        strShown = MsgText(f)
+                                        f.Close()
+                                    End Sub)
+                 Load()
+             End Sub)
+        File.Delete(mstrDefFile)
+        Assert.Contains("画面定義ファイルが読み込めませんでした。", strShown)
+    End Sub
+End Class
