@@ -113,7 +113,7 @@ Partial Public Class mFrmH2432MT
                 Else
                     ' This is the planned stock value over the base value, as a percentage: 1200 /
                     ' 1000 * 100 = 120.
-                    strRecord = strRecord & Format(CDec(drowReceip.Item("EZAI_TY_DKEI")) / CDec(drowReceip.Item("YOS_B_ZAIKO")) * 100, "###0.00,") & ","
+                    strRecord = strRecord & Format(CDec(drowReceip.Item("EZAI_TY_DKEI")) / CDec(drowReceip.Item("YOS_B_ZAIKO")) * 100, "###0.00") & ","
                 End If
 
                 decARARI = 0

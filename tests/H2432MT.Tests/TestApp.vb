@@ -56,6 +56,19 @@ Public Module TestApp
         tmr.Start()
     End Sub
 
+    ' Answers the next save dialog: the file name typed and Save pressed, or Cancel when Nothing.
+    Public Sub AnswerSaveDialog(ByVal strFile As String)
+        WhenShown(Of Form)(Sub(f)
+                               Dim ctls = f.Controls.Cast(Of Control)
+                               If strFile Is Nothing Then
+                                   ctls.OfType(Of Button).First(Function(b) b.Text = "Cancel").PerformClick()
+                               Else
+                                   ctls.OfType(Of ComboBox).Last(Function(c) c.GetType() Is GetType(ComboBox)).Text = strFile
+                                   ctls.OfType(Of Button).First(Function(b) b.Text = "Save").PerformClick()
+                               End If
+                           End Sub)
+    End Sub
+
     ' The text a message box (Mono's MessageBoxForm) shows.
     Public Function MsgText(ByVal f As Form) As String
         Dim fld = f.GetType().GetField("msgbox_text", BindingFlags.Instance Or BindingFlags.NonPublic)
