@@ -57,11 +57,13 @@ Public Class CsvTests
 
     <Fact>
     Public Sub A_cancelled_save_dialog_writes_nothing_and_shows_message_21()
-        Dim strBefore As String = gstrIniCSV_WRITE_PATHLast
+        Dim strDefault As String = Path.Combine(Path.GetTempPath(), "大分類別商品管理表(シーズン別)_H2432MT.csv")
+        File.Delete(strDefault)
         RunF8(Nothing)
-        Assert.False(File.Exists(gobjCommDB.mstrCSV_Write_File_Name & ""))
+        Assert.False(File.Exists(strDefault))
+        Assert.Equal(1, gobjCommDB.mintCSV_Write_Status)
         OnUI(Sub() gobjCommDB.FncGET_MSG(21, 21))
         Assert.Equal(gobjCommDB.mstrMsg_1, gFrmプリント範囲.CntFP.mcntFPstrMsg)
-        Assert.Equal(strBefore, gstrIniCSV_WRITE_PATHLast)
+        Assert.Equal(gobjCommDB.Xml初期設定.XmlCSV_WRITE_PATHLast, gstrIniCSV_WRITE_PATHLast)
     End Sub
 End Class
