@@ -214,7 +214,16 @@ Public Module ModH2432MT_Main
         Call subObject_New()
 
         Application.EnableVisualStyles()
-        Application.Run(New mFrmH2432MT)
+        ' Mono ignores Close on the disabled host form; once its Shown has run the dialog, it is
+        ' enabled and closed here, so that FormClosed writes the settings and the program ends.
+        Dim frm As New mFrmH2432MT
+        AddHandler frm.Shown, Sub()
+                                  If Not frm.IsDisposed Then
+                                      frm.Enabled = True
+                                      frm.Close()
+                                  End If
+                              End Sub
+        Application.Run(frm)
     End Sub
 
     '共通クラス・マスタ・画面の生成（mFrmH2432MT_Load の前）

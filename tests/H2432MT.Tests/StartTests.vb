@@ -21,7 +21,8 @@ Public Class StartTests
         Assert.Equal(3, gint期首)
         Assert.Equal(20, gint締日)
         Assert.True(File.Exists(mstrDefFile))
-        Assert.Equal("大分類別商品管理表(シーズン別)", gHeaderTitle2)
+        Assert.Equal("大分類別商品管理表", gHeaderTitle2)
+        Assert.Equal("大分類別商品管理表(シーズン別)", RTrim(gudt項目Data(0).mstrMemo1))
         Assert.Equal(1, gudt項目Data(1).mintFlag)
 
         ' An existing definition is read back: 店舗 hidden, a printer named.
