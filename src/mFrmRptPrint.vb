@@ -21,6 +21,7 @@ Public Class mFrmRptPrint
     Private WithEvents btn閉じる As New Button With {.Text = "閉じる(F1)"}
     Private WithEvents btn前頁 As New Button With {.Text = "前頁"}
     Private WithEvents btn次頁 As New Button With {.Text = "次頁"}
+    Private WithEvents btn全体 As New Button With {.Text = "全体"}
     Private mfnt明細 As New Font("IPAGothic", 7)
     Private mfntタイトル As New Font("IPAGothic", 12, FontStyle.Bold)
     Private mintRow As Integer                        '次に印字する行
@@ -85,12 +86,13 @@ Public Class mFrmRptPrint
                     Me.Close()
                 Case Else  'プレビュー
                     Me.Text = gHeaderTitle
+                    Me.Bounds = Screen.PrimaryScreen.WorkingArea
                     Me.WindowState = FormWindowState.Maximized
                     Me.KeyPreview = True
                     Dim pnl As New FlowLayoutPanel With {.Dock = DockStyle.Top, .Height = 32}
-                    pnl.Controls.AddRange(New Control() {btn閉じる, btn前頁, btn次頁})
+                    pnl.Controls.AddRange(New Control() {btn閉じる, btn前頁, btn次頁, btn全体})
                     ppvPreview.Dock = DockStyle.Fill
-                    ppvPreview.AutoZoom = True
+                    ppvPreview.Zoom = 1 / mcint倍率    '原寸
                     ppvPreview.Document = mdocPrint
                     Me.Controls.Add(ppvPreview)
                     Me.Controls.Add(pnl)
@@ -112,6 +114,11 @@ Public Class mFrmRptPrint
     Private Sub mdocPrint_BeginPrint(ByVal sender As Object, ByVal e As PrintEventArgs) Handles mdocPrint.BeginPrint
         mintRow = 0
         mintPage = 0
+    End Sub
+
+    'プレビューの頁ができたら（印刷中の表示が消えた後）キー入力をこのフォームに戻す
+    Private Sub mdocPrint_EndPrint(ByVal sender As Object, ByVal e As PrintEventArgs) Handles mdocPrint.EndPrint
+        If gintPrintType = 1 Then Me.BeginInvoke(New MethodInvoker(Sub() btn閉じる.Focus()))
     End Sub
 
     Private Sub mdocPrint_PrintPage(ByVal sender As Object, ByVal e As PrintPageEventArgs) Handles mdocPrint.PrintPage
@@ -288,6 +295,17 @@ Public Class mFrmRptPrint
 
     Private Sub btn次頁_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btn次頁.Click
         ppvPreview.StartPage = ppvPreview.StartPage + 1
+    End Sub
+
+    '原寸と全体（頁を画面に合わせる）の切替
+    Private Sub btn全体_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btn全体.Click
+        If ppvPreview.AutoZoom Then
+            ppvPreview.Zoom = 1 / mcint倍率
+            btn全体.Text = "全体"
+        Else
+            ppvPreview.AutoZoom = True
+            btn全体.Text = "原寸"
+        End If
     End Sub
 
     Private Sub mFrmRptPrint_KeyDown(ByVal sender As Object, ByVal e As KeyEventArgs) Handles Me.KeyDown

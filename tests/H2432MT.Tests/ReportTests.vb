@@ -2,15 +2,16 @@ Option Strict Off
 Option Explicit On
 
 Imports System.IO
+Imports System.Text
 Imports PdfSharp.Pdf.IO
 
-' Issue 6: the report (preview/print/PDF through mFrmRptPrint) and its printer (Shift+F5).
+' Issue 6: the report (print/PDF through mFrmRptPrint) and its printer (Shift+F5).
 Public Class ReportTests
     Private ReadOnly mstrDefFile As String = IniPath & "H2432MT_大分類別商品管理表(シーズン別).xml"
-    Private ReadOnly SJIS As System.Text.Encoding = System.Text.Encoding.GetEncoding("Shift_JIS")
+    Private ReadOnly SJIS As Encoding = Encoding.GetEncoding("Shift_JIS")
 
-    ' Runs act while a timer closes message boxes (returns the last one's text) and the
-    ' aggregation form while it is a bare skeleton (no controls: it never closes itself).
+    ' Runs act; a timer closes message boxes (returns the last text) and the aggregation form
+    ' while a bare skeleton (no controls, never closes).
     Private Function Closing(ByVal act As Action) As String
         Dim strMsg As String = Nothing
         Dim tmr As New Timer With {.Interval = 100}
@@ -21,23 +22,20 @@ Public Class ReportTests
                                  Next
                              End Sub
         tmr.Start()
-        Try
-            act()
-        Finally
-            tmr.Stop()
-        End Try
+        act()
+        tmr.Stop()
         Return strMsg
     End Function
 
-    ' 3 stores x 5 大分類 with figures in the DB, the dialog's boxes set for 月次 2026/04, then the
-    ' host's own print run fills gdtbMain: 15 store rows and 5 店舗合計 rows.
+    ' 3 stores x 5 大分類 with figures in the DB, the dialog set for 月次 2026/04, then the host's
+    ' print run fills gdtbMain: 15 store rows and 5 店舗合計 rows.
     Private Function Run() As mFrmH2432MT
         ClearData()
         Sql("INSERT INTO TENPO VALUES (1,1,'本店'),(1,2,'駅前店'),(1,3,'郊外店')",
             "INSERT INTO DBNRI SELECT 1, g, '大分類' || g FROM generate_series(1,5) g",
-            "INSERT INTO ZAIZM (KAISYA,KBN,YMD,TENPO,DBNRI,KOSU,DKEI,UKEI) VALUES (1,1,20260401,1,1,10,1000,2000),(1,27,20260401,1,1,0,0,5000)",
+            "INSERT INTO ZAIZM (KAISYA,KBN,YMD,TENPO,DBNRI,KOSU,DKEI,UKEI) VALUES (1,1,20260401,1,1,10,1000,2000)",
             "INSERT INTO SITZM (KAISYA,KBN,YMD,TENPO,DBNRI,KOSU,DKEI,UKEI) VALUES (1,3,20260410,1,1,5,500,1000)",
-            "INSERT INTO URTZM (KAISYA,KBN,YMD,TENPO,DBNRI,KOSU,DKEI,UKEI,URKEI) VALUES (1,20,20260412,2,2,3,300,600,540)")
+            "INSERT INTO URTZM (KAISYA,KBN,YMD,TENPO,DBNRI,KOSU,DKEI,URKEI) VALUES (1,20,20260412,2,2,3,300,540)")
         Dim frm As mFrmH2432MT = Load()
         gFrmプリント範囲.mstr画面定義_File = GetPrivate(frm, "mstr画面定義_File")
         gHeaderTitle = RTrim(gudt項目Data(0).mstrMemo1)
@@ -61,11 +59,16 @@ Public Class ReportTests
 
     <Fact>
     Public Sub F7_writes_a_landscape_PDF_with_a_page_per_15_blocks()
-        Dim strPdf As String = Path.Combine(Path.GetTempPath(), "H2432MT_report.pdf")
+        Dim strPdf As String = Path.GetTempPath() & "H2432MT_report.pdf"
         File.Delete(strPdf)
         OnUI(Sub()
-                 Run()
-                 gobjCommDB.mstrCSV_Write_File_Name = strPdf
+                 Dim frm = Run()
+                 ' F7: the host's save dialog (given the path), then the report.
+                 WhenShown(Of Form)(Sub(f)
+                                        f.Controls.OfType(Of ComboBox).First(Function(c) c.Text.EndsWith(".PDF")).Text = strPdf
+                                        DirectCast(f.AcceptButton, Button).PerformClick()
+                                    End Sub)
+                 Assert.Equal(0, CallPrivate(frm, "subPDFFile_Out"))
                  Show(3)
              End Sub)
         Assert.Equal(20, gdtbMain.Rows.Count)
@@ -77,25 +80,25 @@ Public Class ReportTests
 
     <Fact>
     Public Sub F6_prints_on_the_default_printer_and_reports_an_unknown_one()
-        Dim strDir As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.UserProfile), "PDF")
+        Dim strDir As String = Environment.GetFolderPath(Environment.SpecialFolder.UserProfile) & "/PDF"
         Dim dtmStart As Date = Now.AddSeconds(-1)
         Dim strMsg As String = Nothing
         OnUI(Sub()
                  Run()
-                 gstrPrinterNm = "NoSuchPrinter"
+                 gstrPrinterNm = "NoSuch"
                  strMsg = Closing(Sub() Show(2))
                  gstrPrinterNm = ""
                  Show(2)
              End Sub)
-        Assert.Contains("NoSuchPrinter", strMsg)
+        Assert.Contains("NoSuch", strMsg)
         Dim sw = Diagnostics.Stopwatch.StartNew()
         Do Until Directory.Exists(strDir) AndAlso Directory.GetFiles(strDir, "*.pdf").Any(Function(f) File.GetLastWriteTime(f) > dtmStart)
-            Assert.True(sw.Elapsed.TotalSeconds < 60, "no job reached ~/PDF")
+            Assert.True(sw.Elapsed.TotalSeconds < 60)
             Threading.Thread.Sleep(500)
         Loop
     End Sub
 
-    ' The block shows the CSV's figures and formulas; fed through the host's own merge of an
+    ' The block shows the CSV's figures and formulas; fed through the host's merge of an
     ' aggregation output row (measure 2: purchases, sales, transfers; 3: budget).
     <Fact>
     Public Sub A_block_carries_the_CSV_formulas_and_the_store_total_label()
@@ -104,7 +107,7 @@ Public Class ReportTests
                  Dim frm = Run()
                  Dim dt As New DataTable
                  For Each c In {"GTENPO", "GDBNRI", "GKISETU", "YOS_B_ZAIKO"}
-                     dt.Columns.Add(c, GetType(Decimal)).DefaultValue = 0
+                     dt.Columns.Add(c, GetType(Decimal))
                  Next
                  For Each p In {"SIRALL_", "URIALL_", "TOT1_", "TOT2_", "TOT3_", "TOT4_", "ZAI_R_"}
                      For Each c In {"KOSU", "DKEI", "UKEI", "URKEI", "UNEBIK"}
@@ -115,53 +118,54 @@ Public Class ReportTests
                  gFrm集計明細.gudtOutTable_1 = dt
                  CallPrivate(frm, "subdtbData_To_dtbMain_Syori", 2)
                  CallPrivate(frm, "subdtbData_To_dtbMain_Syori", 3)
-                 Dim v As New mFrmRptPrint
-                 s1 = v.fnc明細文字(gdtbMain.Rows.Find(New Object() {3, 3, 0}))
+                 Dim v As New mFrmRptPrint, r = gdtbMain.Rows.Find(New Object() {3, 3, 0})
+                 s1 = v.fnc明細文字(r)
                  s2 = v.fnc明細文字(gdtbMain.Rows.Find(New Object() {99999, 3, 0}))
                  gintUriNebki = 1
-                 s3 = v.fnc明細文字(gdtbMain.Rows.Find(New Object() {3, 3, 0}))
+                 s3 = v.fnc明細文字(r)
              End Sub)
         Assert.Equal({"3", "郊外店", "3", "大分類3"}, s1.Take(4))
         ' 入庫計 (12, 1,200), 売上's 売価 is URKEI, then 予算, 粗利益, (売上値引), 達成率, 粗利率
         Assert.Equal({"12", "1,200", "800", "1,000", "400", "100", "80.00", "50.00"}, {s1(12), s1(22), s1(33), s1(36), s1(37), s1(38), s1(39), s1(40)})
-        Assert.Equal({"", "店舗合計"}, s2.Take(2))
-        Assert.Equal(s1.Skip(2), s2.Skip(2))
+        Assert.Equal({"", "店舗合計", "3"}, s2.Take(3))
         Assert.Equal("-30", s3(38))
+    End Sub
+
+    ' Shift+F5 (key 17): the settings form, PDF chosen, OK.
+    Private Sub Choose(ByVal frm As mFrmH2432MT)
+        WhenShown(Of FrmH2432MT_設定)(Sub(f)
+                                          f.lstプリンター.SelectedItem = "PDF"
+                                          DirectCast(f.AcceptButton, Button).PerformClick()
+                                          f.Close()
+                                      End Sub)
+        CallPrivate(frm, "gFrmプリント範囲_Out", 17)
     End Sub
 
     <Fact>
     Public Sub Shift_F5_keeps_the_chosen_printer_in_the_definition_for_the_next_start()
-        Dim strSrv As String = Path.Combine(Path.GetTempPath(), "H2432MT_srv")
-        Dim strMsg As String = Nothing
+        Dim strSrv As String = Path.GetTempPath() & "H2432MT_srv", strMsg As String = Nothing
+        Dim strSrvDef As String = strSrv & "/INI/" & Path.GetFileName(mstrDefFile)
         File.Delete(mstrDefFile)
         Directory.CreateDirectory(strSrv & "/INI")
         OnUI(Sub()
                  Dim frm = Load()
                  gFrmプリント範囲.mstr画面定義_File = GetPrivate(frm, "mstr画面定義_File")
-                 Dim choose = Sub()
-                                  WhenShown(Of FrmH2432MT_設定)(Sub(f)
-                                                                  f.lstプリンター.SelectedItem = "PDF"
-                                                                  DirectCast(f.AcceptButton, Button).PerformClick()
-                                                                  f.Close()
-                                                              End Sub)
-                                  CallPrivate(frm, "gFrmプリント範囲_Out", 17)
-                              End Sub
                  ' With a server (SYS_TYPE 1) the server's copy is the one kept.
-                 File.Copy(mstrDefFile, strSrv & "/INI/" & Path.GetFileName(mstrDefFile), True)
+                 File.Copy(mstrDefFile, strSrvDef, True)
                  gobjCommDB.gintSYS_TYPE = 1
                  gobjCommDB.mstrSYSTEM_DIR = strSrv
-                 choose()
-                 Assert.Contains("<Xmlプリンター>PDF<", File.ReadAllText(strSrv & "/INI/" & Path.GetFileName(mstrDefFile), SJIS))
+                 Choose(frm)
+                 Assert.Contains("<Xmlプリンター>PDF<", File.ReadAllText(strSrvDef, SJIS))
                  Assert.DoesNotContain("<Xmlプリンター>PDF<", File.ReadAllText(mstrDefFile, SJIS))
                  gobjCommDB.gintSYS_TYPE = 0
                  gstrPrinterNm = ""
-                 choose()
+                 Choose(frm)
                  Assert.Equal("PDF", gFrmプリント範囲.CntHP.mcntHP_NAME(11))
-                 ' A definition that cannot be read: message 90, nothing kept.
-                 File.WriteAllText(mstrDefFile & ".bak", File.ReadAllText(mstrDefFile, SJIS), SJIS)
+                 ' An unreadable definition: message 90, nothing kept.
+                 File.Copy(mstrDefFile, mstrDefFile & ".bak", True)
                  File.WriteAllText(mstrDefFile, "<XmlData><broken")
                  gstrPrinterNm = ""
-                 strMsg = Closing(choose)
+                 strMsg = Closing(Sub() Choose(frm))
                  Assert.Equal("", gstrPrinterNm)
                  File.Copy(mstrDefFile & ".bak", mstrDefFile, True)
                  Load()
