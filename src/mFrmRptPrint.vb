@@ -26,7 +26,7 @@ Public Class mFrmRptPrint
     Private mfntタイトル As New Font("IPAGothic", 12, FontStyle.Bold)
     Private mintRow As Integer                        '次に印字する行
     Private mintPage As Integer                       '印字中の頁
-    Private mpag() As PreviewPageInfo                 '頁画像
+    Private mctl頁画像 As New Cls頁画像                '頁画像（PNG）
     Private Const mcint倍率 As Integer = 2            '頁画像は 200dpi
 
     '段ごとの列（入庫計は仕入～振替－の合計、売上の売価は URKEI）
@@ -34,7 +34,7 @@ Public Class mFrmRptPrint
     Private ReadOnly mstr段() As String = {"_KOSU", "_DKEI", "_UKEI"}
 
     Private Sub mFrmRptPrint_Load(ByVal sender As Object, ByVal e As EventArgs) Handles Me.Load
-        'Ａ４横。頁画像（1/100インチ＝1画素）は用紙の縦横のまま作られるので、横長で２倍の用紙として渡す
+        'Ａ４横。頁画像（1/100インチ＝1画素）は用紙の縦横のまま作られるので、横長で２倍（200dpi）の用紙として渡す
         With mdocPrint.DefaultPageSettings
             .PaperSize = New PaperSize("A4", 1169 * mcint倍率, 827 * mcint倍率)
             .Landscape = False
@@ -42,10 +42,8 @@ Public Class mFrmRptPrint
         End With
         Try
             If gintPrintType = 2 Or gintPrintType = 3 Then
-                Dim ctlPreview As New PreviewPrintController
-                mdocPrint.PrintController = ctlPreview
+                mdocPrint.PrintController = mctl頁画像
                 mdocPrint.Print()
-                mpag = ctlPreview.GetPreviewPageInfo()
             End If
             Select Case gintPrintType
                 Case 2  '即印字：帳票のプリンター、なければ初期設定のプリンター、なければ既定
@@ -61,7 +59,7 @@ Public Class mFrmRptPrint
                         For Each ps As PaperSize In .PrinterSettings.PaperSizes
                             If ps.Kind = PaperKind.A4 Then .DefaultPageSettings.PaperSize = ps
                         Next
-                        .DefaultPageSettings.Landscape = True
+                        .DefaultPageSettings.Landscape = False
                         .PrintController = New StandardPrintController
                         mintPage = 0
                         .Print()
@@ -69,16 +67,12 @@ Public Class mFrmRptPrint
                     Me.Close()
                 Case 3  'ＰＤＦ：頁画像をＰＤＦの頁に貼る
                     Using pdf As New PdfDocument
-                        For Each info As PreviewPageInfo In mpag
+                        For Each bytPNG As Byte() In mctl頁画像.mlstPNG
                             Dim page As PdfPage = pdf.AddPage()
                             page.Width = XUnit.FromInch(11.69)
                             page.Height = XUnit.FromInch(8.27)
-                            Using ms As New MemoryStream
-                                info.Image.Save(ms, Imaging.ImageFormat.Png)
-                                ms.Position = 0
-                                Using xg As XGraphics = XGraphics.FromPdfPage(page), img As XImage = XImage.FromStream(ms)
-                                    xg.DrawImage(img, 0, 0, page.Width.Point, page.Height.Point)
-                                End Using
+                            Using ms As New MemoryStream(bytPNG), xg As XGraphics = XGraphics.FromPdfPage(page), img As XImage = XImage.FromStream(ms)
+                                xg.DrawImage(img, 0, 0, page.Width.Point, page.Height.Point)
                             End Using
                         Next
                         pdf.Save(gobjCommDB.mstrCSV_Write_File_Name)
@@ -104,12 +98,41 @@ Public Class mFrmRptPrint
         End Try
     End Sub
 
-    '即印字：頁画像を用紙いっぱいに
+    '即印字：Ａ４縦の用紙に横長の頁画像を90度回して貼る
+    '（横向き印刷は Mono では２頁目から回転が重なり、Graphics も頁をまたいで変換を持ち越すため）
     Private Sub mdoc印刷_PrintPage(ByVal sender As Object, ByVal e As PrintPageEventArgs) Handles mdoc印刷.PrintPage
-        e.Graphics.DrawImage(mpag(mintPage).Image, 0, 0, 1169, 827)
+        Using ms As New MemoryStream(mctl頁画像.mlstPNG(mintPage)), img As Image = Image.FromStream(ms)
+            e.Graphics.ResetTransform()
+            e.Graphics.TranslateTransform(827, 0)
+            e.Graphics.RotateTransform(90)
+            e.Graphics.DrawImage(img, 0, 0, 1169, 827)
+        End Using
         mintPage = mintPage + 1
-        e.HasMorePages = mintPage < mpag.Length
+        e.HasMorePages = mintPage < mctl頁画像.mlstPNG.Count
     End Sub
+
+    '頁画像を作る印刷コントローラー（用紙の大きさの画像に描き、頁ごとに PNG にして持つ）
+    Private Class Cls頁画像
+        Inherits PrintController
+        Public mlstPNG As New List(Of Byte())
+        Private mbmp As Bitmap
+
+        Public Overrides Function OnStartPage(ByVal document As PrintDocument, ByVal e As PrintPageEventArgs) As Graphics
+            mbmp = New Bitmap(e.PageSettings.PaperSize.Width, e.PageSettings.PaperSize.Height, Imaging.PixelFormat.Format24bppRgb)
+            Dim g As Graphics = Graphics.FromImage(mbmp)
+            g.Clear(Color.White)
+            Return g
+        End Function
+
+        Public Overrides Sub OnEndPage(ByVal document As PrintDocument, ByVal e As PrintPageEventArgs)
+            e.Graphics.Dispose()
+            Using ms As New MemoryStream
+                mbmp.Save(ms, Imaging.ImageFormat.Png)
+                mlstPNG.Add(ms.ToArray)
+            End Using
+            mbmp.Dispose()
+        End Sub
+    End Class
 
     Private Sub mdocPrint_BeginPrint(ByVal sender As Object, ByVal e As PrintEventArgs) Handles mdocPrint.BeginPrint
         mintRow = 0
