@@ -3,7 +3,7 @@ Option Explicit On
 
 Imports System.IO
 
-' Issue 5: F8 through the host's gFrmプリント範囲_Out, the save dialog answered as a user does.
+' Issue 5: F8 in the dialog the host shows, the save dialog answered as a user does.
 Public Class CsvTests
     Private ReadOnly Shift_JIS As System.Text.Encoding = System.Text.Encoding.GetEncoding("Shift_JIS")
 
@@ -17,19 +17,15 @@ Public Class CsvTests
             "INSERT INTO ZAIZM (KAISYA, KBN, YMD, TENPO, DBNRI, KISETU, KOSU, DKEI, UKEI) VALUES (1, 1, 20260401, 1, 10, 1, 12, 1200, 2400)",
             "INSERT INTO ZAIZM (KAISYA, KBN, YMD, TENPO, DBNRI, KISETU, UKEI) VALUES (1, 27, 20260430, 1, 10, 1, 1000)")
         Dim frm As mFrmH2432MT = Nothing
-        OnUI(Sub()
-                 frm = Load()
-                 With gFrmプリント範囲
-                     .txt日付From.Text = "2026/04/15"
-                     .txt店舗From.Text = "0" : .txt店舗To.Text = "99999"
-                     .txt大分類From.Text = "0" : .txt大分類To.Text = "9999"
-                     .chk1_1.Checked = True : .chk1_2.Checked = True
-                     .chk2_1.Checked = True : .chk2_2.Checked = False
-                     .rbn2_3.Checked = True
-                 End With
-                 AnswerSaveDialog(strFile)
-                 CallPrivate(frm, "gFrmプリント範囲_Out", 8)
-             End Sub)
+        OnUI(Sub() frm = Load())
+        ' The dialog as the user fills it: 月次, seasons on, zero rows kept; then F8.
+        RunDialog(frm, Sub(dlg)
+                           dlg.txt日付From.Text = "2026/04/15"
+                           dlg.rbn2_3.Checked = True
+                           dlg.chk2_2.Checked = False
+                           AnswerSaveDialog(strFile)
+                           CallPrivate(dlg, "subFkey_Go", 8)
+                       End Sub)
         Return frm
     End Function
 

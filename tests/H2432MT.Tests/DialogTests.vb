@@ -22,24 +22,6 @@ Public Class DialogTests
         Return frm
     End Function
 
-    ' Runs the host's Shown handler; the action works on the open dialog, which is then closed.
-    Private Sub RunDialog(ByVal frm As mFrmH2432MT, ByVal act As Action(Of Frmプリント範囲))
-        Dim err As Exception = Nothing
-        OnUI(Sub()
-                 WhenShown(Of Frmプリント範囲)(Sub(dlg)
-                                                Try
-                                                    act(dlg)
-                                                Catch ex As Exception
-                                                    err = ex
-                                                Finally
-                                                    dlg.Close()
-                                                End Try
-                                            End Sub)
-                 CallPrivate(frm, "FrmH2432MT_Shown", frm, EventArgs.Empty)
-             End Sub)
-        If err IsNot Nothing Then Throw err
-    End Sub
-
     Private Function MsgLine(ByVal dlg As Frmプリント範囲) As String
         Return GetPrivate(dlg.CntFP, "mlblMsg").Text
     End Function

@@ -39,14 +39,14 @@ Public Module TestApp
         If err IsNot Nothing Then Throw New Exception(err.Message, err)
     End Sub
 
-    ' The next window of type T (or any window when T is Form) that opens gets the action,
-    ' run from a timer on the UI thread while the window's own modal loop runs.
-    Public Sub WhenShown(Of T As Form)(ByVal action As Action(Of T))
+    ' The next window of type T (or any window when T is Form; of that class name when given)
+    ' that opens gets the action, run from a timer on the UI thread while its modal loop runs.
+    Public Sub WhenShown(Of T As Form)(ByVal action As Action(Of T), Optional ByVal strClass As String = Nothing)
         Dim before As New HashSet(Of Form)(Application.OpenForms.Cast(Of Form))
         Dim tmr As New System.Windows.Forms.Timer With {.Interval = 100}
         AddHandler tmr.Tick, Sub()
                                  For Each f As Form In Application.OpenForms.Cast(Of Form).ToList
-                                     If Not before.Contains(f) AndAlso TypeOf f Is T AndAlso f.Visible Then
+                                     If Not before.Contains(f) AndAlso TypeOf f Is T AndAlso f.Visible AndAlso (strClass Is Nothing OrElse f.GetType().Name = strClass) Then
                                          tmr.Stop()
                                          action(DirectCast(f, T))
                                          Return
@@ -66,7 +66,7 @@ Public Module TestApp
                                    ctls.OfType(Of ComboBox).Last(Function(c) c.GetType() Is GetType(ComboBox)).Text = strFile
                                    ctls.OfType(Of Button).First(Function(b) b.Text = "Save").PerformClick()
                                End If
-                           End Sub)
+                           End Sub, "DialogForm")
     End Sub
 
     ' The text a message box (Mono's MessageBoxForm) shows.
@@ -83,6 +83,24 @@ Public Module TestApp
         Call CallPrivate(frm, "mFrmH2432MT_Load", frm, EventArgs.Empty)
         Return frm
     End Function
+
+    ' Runs the host's Shown handler; the action works on the open dialog, which is then closed.
+    Public Sub RunDialog(ByVal frm As mFrmH2432MT, ByVal act As Action(Of Frmプリント範囲))
+        Dim err As Exception = Nothing
+        OnUI(Sub()
+                 WhenShown(Of Frmプリント範囲)(Sub(dlg)
+                                                Try
+                                                    act(dlg)
+                                                Catch ex As Exception
+                                                    err = ex
+                                                Finally
+                                                    dlg.Close()
+                                                End Try
+                                            End Sub)
+                 CallPrivate(frm, "FrmH2432MT_Shown", frm, EventArgs.Empty)
+             End Sub)
+        If err IsNot Nothing Then Throw err
+    End Sub
 
     Public Function CallPrivate(ByVal obj As Object, ByVal name As String, ParamArray args() As Object) As Object
         Try
