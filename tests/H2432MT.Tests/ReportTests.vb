@@ -10,67 +10,39 @@ Public Class ReportTests
     Private ReadOnly mstrDefFile As String = IniPath & "H2432MT_大分類別商品管理表(シーズン別).xml"
     Private ReadOnly SJIS As Encoding = Encoding.GetEncoding("Shift_JIS")
 
-    ' Runs act; a timer closes message boxes (returns the last text) and the aggregation form
-    ' while a bare skeleton (no controls, never closes).
-    Private Function Closing(ByVal act As Action) As String
-        Dim strMsg As String = Nothing
-        Dim tmr As New Timer With {.Interval = 100}
-        AddHandler tmr.Tick, Sub()
-                                 For Each f As Form In Application.OpenForms.Cast(Of Form).ToList
-                                     If f.Visible AndAlso f.GetType.Name = "MessageBoxForm" Then strMsg = MsgText(f) : f.Close()
-                                     If f.Visible AndAlso TypeOf f Is Frm集計明細 AndAlso f.Controls.Count = 0 Then f.Close()
-                                 Next
-                             End Sub
-        tmr.Start()
-        act()
-        tmr.Stop()
-        Return strMsg
-    End Function
-
-    ' 3 stores x 5 大分類 with figures in the DB, the dialog set for 月次 2026/04, then the host's
-    ' print run fills gdtbMain: 15 store rows and 5 店舗合計 rows.
-    Private Function Run() As mFrmH2432MT
+    ' 3 stores x 5 大分類 with figures in the DB.
+    Private Sub Seed()
         ClearData()
         Sql("INSERT INTO TENPO VALUES (1,1,'本店'),(1,2,'駅前店'),(1,3,'郊外店')",
             "INSERT INTO DBNRI SELECT 1, g, '大分類' || g FROM generate_series(1,5) g",
             "INSERT INTO ZAIZM (KAISYA,KBN,YMD,TENPO,DBNRI,KOSU,DKEI,UKEI) VALUES (1,1,20260401,1,1,10,1000,2000)",
             "INSERT INTO SITZM (KAISYA,KBN,YMD,TENPO,DBNRI,KOSU,DKEI,UKEI) VALUES (1,3,20260410,1,1,5,500,1000)",
             "INSERT INTO URTZM (KAISYA,KBN,YMD,TENPO,DBNRI,KOSU,DKEI,URKEI) VALUES (1,20,20260412,2,2,3,300,540)")
-        Dim frm As mFrmH2432MT = Load()
-        gFrmプリント範囲.mstr画面定義_File = GetPrivate(frm, "mstr画面定義_File")
-        gHeaderTitle = RTrim(gudt項目Data(0).mstrMemo1)
-        With gFrmプリント範囲
-            .txt日付From.Text = "2026/04/15"
-            .txt店舗From.Text = "0" : .txt店舗To.Text = "99999"
-            .txt大分類From.Text = "0" : .txt大分類To.Text = "9999"
-            .chk1_1.Checked = True : .chk1_2.Checked = True : .rbn2_3.Checked = True
-        End With
-        CallPrivate(frm, "gFrmプリント範囲_Out", 0)
-        Closing(Sub() CallPrivate(frm, "subプリント実行処理"))
-        Return frm
-    End Function
+    End Sub
 
-    Private Sub Show(ByVal intType As Integer)
-        gintPrintType = intType
-        Using v As New mFrmRptPrint
-            v.ShowDialog()
-        End Using
+    ' The dialog set for 月次 2026/04 without seasons, zero rows kept (15 store rows and 5
+    ' 店舗合計 rows in gdtbMain); act presses the keys.
+    Private Sub Run(ByVal act As Action(Of Frmプリント範囲))
+        Seed()
+        Dim frm As mFrmH2432MT = Nothing
+        OnUI(Sub() frm = Load())
+        RunDialog(frm, Sub(dlg)
+                           dlg.txt日付From.Text = "2026/04/15"
+                           dlg.rbn2_3.Checked = True
+                           dlg.chk2_1.Checked = False
+                           dlg.chk2_2.Checked = False
+                           act(dlg)
+                       End Sub)
     End Sub
 
     <Fact>
     Public Sub F7_writes_a_landscape_PDF_with_a_page_per_15_blocks()
         Dim strPdf As String = Path.GetTempPath() & "H2432MT_report.pdf"
         File.Delete(strPdf)
-        OnUI(Sub()
-                 Dim frm = Run()
-                 ' F7: the host's save dialog (given the path), then the report.
-                 WhenShown(Of Form)(Sub(f)
-                                        f.Controls.OfType(Of ComboBox).First(Function(c) c.Text.EndsWith(".PDF")).Text = strPdf
-                                        DirectCast(f.AcceptButton, Button).PerformClick()
-                                    End Sub)
-                 Assert.Equal(0, CallPrivate(frm, "subPDFFile_Out"))
-                 Show(3)
-             End Sub)
+        Run(Sub(dlg)
+                AnswerSaveDialog(strPdf)
+                CallPrivate(dlg, "subFkey_Go", 7)
+            End Sub)
         Assert.Equal(20, gdtbMain.Rows.Count)
         Using pdf = PdfReader.Open(strPdf, PdfDocumentOpenMode.Import)
             Assert.Equal(2, pdf.PageCount)
@@ -83,13 +55,16 @@ Public Class ReportTests
         Dim strDir As String = Environment.GetFolderPath(Environment.SpecialFolder.UserProfile) & "/PDF"
         Dim dtmStart As Date = Now.AddSeconds(-1)
         Dim strMsg As String = Nothing
-        OnUI(Sub()
-                 Run()
-                 gstrPrinterNm = "NoSuch"
-                 strMsg = Closing(Sub() Show(2))
-                 gstrPrinterNm = ""
-                 Show(2)
-             End Sub)
+        Run(Sub(dlg)
+                gstrPrinterNm = "NoSuch"
+                WhenShown(Of Form)(Sub(f)
+                                       strMsg = MsgText(f)
+                                       f.Close()
+                                   End Sub, "MessageBoxForm")
+                CallPrivate(dlg, "subFkey_Go", 6)
+                gstrPrinterNm = ""
+                CallPrivate(dlg, "subFkey_Go", 6)
+            End Sub)
         Assert.Contains("NoSuch", strMsg)
         Dim sw = Diagnostics.Stopwatch.StartNew()
         Do Until Directory.Exists(strDir) AndAlso Directory.GetFiles(strDir, "*.pdf").Any(Function(f) File.GetLastWriteTime(f) > dtmStart)
@@ -103,8 +78,10 @@ Public Class ReportTests
     <Fact>
     Public Sub A_block_carries_the_CSV_formulas_and_the_store_total_label()
         Dim s1(), s2(), s3() As String
+        Seed()
         OnUI(Sub()
-                 Dim frm = Run()
+                 Dim frm = Load()
+                 gblnItemTenpo = True : gblnAllTenpo = True : gblnKisetuOutput = False
                  Dim dt As New DataTable
                  For Each c In {"GTENPO", "GDBNRI", "GKISETU", "YOS_B_ZAIKO"}
                      dt.Columns.Add(c, GetType(Decimal))
@@ -165,7 +142,11 @@ Public Class ReportTests
                  File.Copy(mstrDefFile, mstrDefFile & ".bak", True)
                  File.WriteAllText(mstrDefFile, "<XmlData><broken")
                  gstrPrinterNm = ""
-                 strMsg = Closing(Sub() Choose(frm))
+                 WhenShown(Of Form)(Sub(f)
+                                        strMsg = MsgText(f)
+                                        f.Close()
+                                    End Sub, "MessageBoxForm")
+                 Choose(frm)
                  Assert.Equal("", gstrPrinterNm)
                  File.Copy(mstrDefFile & ".bak", mstrDefFile, True)
                  Load()
