@@ -214,17 +214,28 @@ Public Module ModH2432MT_Main
         Call subObject_New()
 
         Application.EnableVisualStyles()
-        ' Mono ignores Close on the disabled host form; once its Shown has run the dialog, it is
-        ' enabled and closed here, so that FormClosed writes the settings and the program ends.
-        Dim frm As New mFrmH2432MT
-        AddHandler frm.Shown, Sub()
-                                  If Not frm.IsDisposed Then
-                                      frm.Enabled = True
-                                      frm.Close()
-                                  End If
-                              End Sub
-        Application.Run(frm)
+        Application.Run(New FrmHost)
     End Sub
+
+    ' The host form as Sub Main runs it. Mono ignores Close on the disabled host form and raises
+    ' Shown even after a Close, so a Close asked for in Load (message 90) is kept and done in
+    ' place of Shown, and the dialog never opens; after the dialog, the form is closed here too.
+    ' Either way FormClosed writes the settings and the program ends.
+    Private Class FrmHost
+        Inherits mFrmH2432MT
+        Private mblnClose As Boolean
+
+        Protected Overrides Sub WndProc(ByRef m As Message)
+            If m.Msg = &H10 Then mblnClose = True   'WM_CLOSE
+            MyBase.WndProc(m)
+        End Sub
+
+        Protected Overrides Sub OnShown(ByVal e As EventArgs)
+            If Not mblnClose Then MyBase.OnShown(e)
+            Enabled = True
+            Close()
+        End Sub
+    End Class
 
     '共通クラス・マスタ・画面の生成（mFrmH2432MT_Load の前）
     Public Sub subObject_New()

@@ -37,18 +37,30 @@ Public Class StartTests
         Assert.False(gblnBumonZkubnNot2)
     End Sub
 
+    ' Through Sub Main: after message 90 the program ends, and the dialog never opens.
     <Fact>
     Public Sub A_broken_definition_shows_message_90()
         File.WriteAllText(mstrDefFile, "<XmlData><broken")
         Dim strShown As String = Nothing
-        OnUI(Sub()
-                 WhenShown(Of Form)(Sub(f)
-                                        strShown = MsgText(f)
-                                        f.Close()
-                                    End Sub)
-                 Load()
-             End Sub)
+        Dim blnDialog As Boolean = False
+        ' Sub Main runs on a thread of its own: its message loop ends with the program.
+        Dim th As New Threading.Thread(Sub()
+                                           WhenShown(Of Form)(Sub(f)
+                                                                  strShown = MsgText(f)
+                                                                  AddHandler gFrmプリント範囲.Shown, Sub(s, e)
+                                                                                                       blnDialog = True
+                                                                                                       DirectCast(s, Form).Close()
+                                                                                                   End Sub
+                                                                  f.Close()
+                                                              End Sub, "MessageBoxForm")
+                                           Main()
+                                       End Sub)
+        th.SetApartmentState(Threading.ApartmentState.STA)
+        th.Start()
+        Assert.True(th.Join(60000))
         File.Delete(mstrDefFile)
         Assert.Contains("画面定義ファイルが読み込めませんでした。", strShown)
+        Assert.False(blnDialog)
+        Assert.Null(gobjCommDB)
     End Sub
 End Class
