@@ -43,7 +43,9 @@ Public Class StartTests
         File.WriteAllText(mstrDefFile, "<XmlData><broken")
         Dim strShown As String = Nothing
         Dim blnDialog As Boolean = False
-        ' Sub Main runs on a thread of its own: its message loop ends with the program.
+        ' Sub Main runs on a thread of its own: its message loop ends with the program. The main
+        ' table is new, as in a new process.
+        gdtbMain = New DataTable
         Dim th As New Threading.Thread(Sub()
                                            WhenShown(Of Form)(Sub(f)
                                                                   strShown = MsgText(f)
