@@ -167,14 +167,14 @@ Partial Public Class mFrmH2432MT
         'タイトル表示
         ModH2432MT_Main.gudt項目Data(0).mstrMemo1 = Trim(ModH2432MT_Main.gudt項目Data(0).mstrMemo1)
         ' This captures the trimmed title before the "(シーズン別)" suffix below is added, so
-        ' gHeaderTitle2 never carries that suffix.
+        ' gHeaderTitle2 never carries the suffix added there.
         gHeaderTitle2 = ModH2432MT_Main.gudt項目Data(0).mstrMemo1
 
         ' This reads checkbox group 2, so that group must already be converted above. When its
         ' first option is off, the second option moves to the first option's X, e.g. 388 becomes
-        ' 152, so no gap is left.
+        ' 152, so no gap is left. A title that already ends with the suffix keeps it once.
         If ModH2432MT_Main.gudtチェックボックス項目Data(2).mblnchkNm1Flag = True Then
-            gudt項目Data(0).mstrMemo1 = gudt項目Data(0).mstrMemo1 & "(シーズン別)"
+            If Not gudt項目Data(0).mstrMemo1.EndsWith("(シーズン別)") Then gudt項目Data(0).mstrMemo1 = gudt項目Data(0).mstrMemo1 & "(シーズン別)"
         Else
             gudtチェックボックス項目Data(2).mintchkNm2_X = gudtチェックボックス項目Data(2).mintchkNm1_X
         End If

@@ -215,6 +215,8 @@ Partial Public Class mFrmH2432MT
         ' This must run in Load so the item arrays are filled before the Shown handler copies them
         ' into the dialog.
         Call subXml_画面定義_Read()   '画面定義読込み
+        ' A Close after message 90 has run FormClosed, which released the objects used below.
+        If Me.IsDisposed Then Exit Sub
 
         gobjSystm.subシステム_Clear_All()
         gobjSystm.mudtSYSTM(0).mintKAISYA = gintIni会社

@@ -25,14 +25,17 @@ Public Class StartTests
         Assert.Equal("大分類別商品管理表(シーズン別)", RTrim(gudt項目Data(0).mstrMemo1))
         Assert.Equal(1, gudt項目Data(1).mintFlag)
 
-        ' An existing definition is read back: 店舗 hidden, a printer named.
+        ' An existing definition is read back: 店舗 hidden, a printer named, a title that already
+        ' ends with the season suffix.
         Dim strDef As String = File.ReadAllText(mstrDefFile, System.Text.Encoding.GetEncoding("Shift_JIS"))
         strDef = strDef.Replace("Dummy,店舗コード*:   ,0001", "Dummy,店舗コード*:   ,0000").Replace("<Xmlプリンター />", "<Xmlプリンター>PDF</Xmlプリンター>")
+        strDef = strDef.Replace(",大分類別商品管理表 ", ",大分類別商品管理表(シーズン別) ")
         File.WriteAllText(mstrDefFile, strDef, System.Text.Encoding.GetEncoding("Shift_JIS"))
         Sql("DELETE FROM SNAME")
         OnUI(Sub() Load())
         Assert.Equal(0, gudt項目Data(1).mintFlag)
         Assert.Equal("PDF", gstrPrinterNm)
+        Assert.Equal("大分類別商品管理表(シーズン別)", RTrim(gudt項目Data(0).mstrMemo1))
         Assert.Equal(0, gintSORI_Type)
         Assert.False(gblnBumonZkubnNot2)
     End Sub
