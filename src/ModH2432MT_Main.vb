@@ -103,7 +103,7 @@ Public Module ModH2432MT_Main
 
     'コマンドラインデータ
     Public Structure udtCommandData
-        Dim mstrConnand As String
+        Dim mstrCommand As String
     End Structure
 
     '集計行キー

@@ -17,7 +17,7 @@ Partial Public Class mFrmH2432MT
     '　備考：
     '------------------------------------------------------------------------
     Private Function fncCSV_Write_Item() As Boolean
-        Dim drowReceip As DataRow
+        Dim drowMain As DataRow
         Dim intColCount As Integer
         Dim intCount As Integer
         Dim strRecord As String
@@ -34,7 +34,7 @@ Partial Public Class mFrmH2432MT
             .mcntFPintPbar(1) = intCount           'カウンタカウント
             'ＣＳＶ書出し処理
             fncCSV_Write_Item = True
-            For Each drowReceip In gdtbMain.Rows
+            For Each drowMain In gdtbMain.Rows
                 intCount = intCount + 1               'カウント
                 .mcntFPintPbar(1) = intCount          'カウンタカウント
                 .cntsubFP_Disp(6)
@@ -42,78 +42,78 @@ Partial Public Class mFrmH2432MT
                 strRecord = ""
                 ' 99999 marks the all-store total row built in subRowData_Syori. It gets an empty
                 ' code and a fixed label instead of a store name lookup.
-                If CInt(drowReceip.Item("TENPO")) = 99999 Then
+                If CInt(drowMain.Item("TENPO")) = 99999 Then
                     strRecord = strRecord & ","
                     strRecord = strRecord & "店舗合計,"
                 Else
-                    strRecord = strRecord & drowReceip.Item("TENPO").ToString & ","
-                    strRecord = strRecord & gFnc店舗名称取得(drowReceip.Item("TENPO")) & ","
+                    strRecord = strRecord & drowMain.Item("TENPO").ToString & ","
+                    strRecord = strRecord & gFnc店舗名称取得(drowMain.Item("TENPO")) & ","
                 End If
-                strRecord = strRecord & drowReceip.Item("DBNRI").ToString & ","
-                strRecord = strRecord & gFnc大分類名称取得(drowReceip.Item("DBNRI")) & ","
+                strRecord = strRecord & drowMain.Item("DBNRI").ToString & ","
+                strRecord = strRecord & gFnc大分類名称取得(drowMain.Item("DBNRI")) & ","
 
                 ' The season code and name are written only when season output is on, so every
                 ' later column shifts by two.
                 If gblnKisetuOutput Then
-                    strRecord = strRecord & drowReceip.Item("KISETU").ToString & ","
-                    strRecord = strRecord & gFnc季節名称取得(drowReceip.Item("KISETU")) & ","
+                    strRecord = strRecord & drowMain.Item("KISETU").ToString & ","
+                    strRecord = strRecord & gFnc季節名称取得(drowMain.Item("KISETU")) & ","
                 End If
                 '先月在庫
-                strRecord = strRecord & drowReceip.Item("SZAI_TA_KOSU").ToString & ","
-                strRecord = strRecord & drowReceip.Item("SZAI_TA_DKEI").ToString & ","
-                strRecord = strRecord & drowReceip.Item("SZAI_TA_UKEI").ToString & ","
+                strRecord = strRecord & drowMain.Item("SZAI_TA_KOSU").ToString & ","
+                strRecord = strRecord & drowMain.Item("SZAI_TA_DKEI").ToString & ","
+                strRecord = strRecord & drowMain.Item("SZAI_TA_UKEI").ToString & ","
                 '仕入
-                strRecord = strRecord & drowReceip.Item("SIRALL_KOSU").ToString & ","
-                strRecord = strRecord & drowReceip.Item("SIRALL_DKEI").ToString & ","
-                strRecord = strRecord & drowReceip.Item("SIRALL_UKEI").ToString & ","
+                strRecord = strRecord & drowMain.Item("SIRALL_KOSU").ToString & ","
+                strRecord = strRecord & drowMain.Item("SIRALL_DKEI").ToString & ","
+                strRecord = strRecord & drowMain.Item("SIRALL_UKEI").ToString & ","
                 '移動入
-                strRecord = strRecord & drowReceip.Item("IDO_I_KOSU").ToString & ","
-                strRecord = strRecord & drowReceip.Item("IDO_I_DKEI").ToString & ","
-                strRecord = strRecord & drowReceip.Item("IDO_I_UKEI").ToString & ","
+                strRecord = strRecord & drowMain.Item("IDO_I_KOSU").ToString & ","
+                strRecord = strRecord & drowMain.Item("IDO_I_DKEI").ToString & ","
+                strRecord = strRecord & drowMain.Item("IDO_I_UKEI").ToString & ","
                 '移動出
-                strRecord = strRecord & drowReceip.Item("IDO_O_KOSU").ToString & ","
-                strRecord = strRecord & drowReceip.Item("IDO_O_DKEI").ToString & ","
-                strRecord = strRecord & drowReceip.Item("IDO_O_UKEI").ToString & ","
+                strRecord = strRecord & drowMain.Item("IDO_O_KOSU").ToString & ","
+                strRecord = strRecord & drowMain.Item("IDO_O_DKEI").ToString & ","
+                strRecord = strRecord & drowMain.Item("IDO_O_UKEI").ToString & ","
                 '返品出
-                strRecord = strRecord & Format(drowReceip.Item("FUR_I_KOSU"), "0") & ","
-                strRecord = strRecord & Format(drowReceip.Item("FUR_I_DKEI"), "0") & ","
-                strRecord = strRecord & Format(drowReceip.Item("FUR_I_UKEI"), "0") & ","
+                strRecord = strRecord & Format(drowMain.Item("FUR_I_KOSU"), "0") & ","
+                strRecord = strRecord & Format(drowMain.Item("FUR_I_DKEI"), "0") & ","
+                strRecord = strRecord & Format(drowMain.Item("FUR_I_UKEI"), "0") & ","
                 '返品入
-                strRecord = strRecord & Format(drowReceip.Item("FUR_O_KOSU"), "0") & ","
-                strRecord = strRecord & Format(drowReceip.Item("FUR_O_DKEI"), "0") & ","
-                strRecord = strRecord & Format(drowReceip.Item("FUR_O_UKEI"), "0") & ","
+                strRecord = strRecord & Format(drowMain.Item("FUR_O_KOSU"), "0") & ","
+                strRecord = strRecord & Format(drowMain.Item("FUR_O_DKEI"), "0") & ","
+                strRecord = strRecord & Format(drowMain.Item("FUR_O_UKEI"), "0") & ","
 
                 ' These totals add the five columns exactly as stored, with no subtraction for
                 ' outgoing transfers or returns. Any sign for outgoing movement must already be in
                 ' the data.
-                strRecord = strRecord & Format(CDec(drowReceip.Item("SIRALL_KOSU")) + CDec(drowReceip.Item("IDO_I_KOSU")) + CDec(drowReceip.Item("IDO_O_KOSU")) + CDec(drowReceip.Item("FUR_I_KOSU")) + CDec(drowReceip.Item("FUR_O_KOSU")), "0") & ","
-                strRecord = strRecord & Format(CDec(drowReceip.Item("SIRALL_DKEI")) + CDec(drowReceip.Item("IDO_I_DKEI")) + CDec(drowReceip.Item("IDO_O_DKEI")) + CDec(drowReceip.Item("FUR_I_DKEI")) + CDec(drowReceip.Item("FUR_O_DKEI")), "0") & ","
-                strRecord = strRecord & Format(CDec(drowReceip.Item("SIRALL_UKEI")) + CDec(drowReceip.Item("IDO_I_UKEI")) + CDec(drowReceip.Item("IDO_O_UKEI")) + CDec(drowReceip.Item("FUR_I_UKEI")) + CDec(drowReceip.Item("FUR_O_UKEI")), "0") & ","
+                strRecord = strRecord & Format(CDec(drowMain.Item("SIRALL_KOSU")) + CDec(drowMain.Item("IDO_I_KOSU")) + CDec(drowMain.Item("IDO_O_KOSU")) + CDec(drowMain.Item("FUR_I_KOSU")) + CDec(drowMain.Item("FUR_O_KOSU")), "0") & ","
+                strRecord = strRecord & Format(CDec(drowMain.Item("SIRALL_DKEI")) + CDec(drowMain.Item("IDO_I_DKEI")) + CDec(drowMain.Item("IDO_O_DKEI")) + CDec(drowMain.Item("FUR_I_DKEI")) + CDec(drowMain.Item("FUR_O_DKEI")), "0") & ","
+                strRecord = strRecord & Format(CDec(drowMain.Item("SIRALL_UKEI")) + CDec(drowMain.Item("IDO_I_UKEI")) + CDec(drowMain.Item("IDO_O_UKEI")) + CDec(drowMain.Item("FUR_I_UKEI")) + CDec(drowMain.Item("FUR_O_UKEI")), "0") & ","
 
                 '売上
-                strRecord = strRecord & drowReceip.Item("URIALL_KOSU").ToString & ","
-                strRecord = strRecord & drowReceip.Item("URIALL_DKEI").ToString & ","
-                strRecord = strRecord & drowReceip.Item("URIALL_URKEI").ToString & ","
+                strRecord = strRecord & drowMain.Item("URIALL_KOSU").ToString & ","
+                strRecord = strRecord & drowMain.Item("URIALL_DKEI").ToString & ","
+                strRecord = strRecord & drowMain.Item("URIALL_URKEI").ToString & ","
                 '在庫
-                strRecord = strRecord & drowReceip.Item("ZAI_R_KOSU").ToString & ","
-                strRecord = strRecord & drowReceip.Item("ZAI_R_DKEI").ToString & ","
-                strRecord = strRecord & drowReceip.Item("ZAI_R_UKEI").ToString & ","
+                strRecord = strRecord & drowMain.Item("ZAI_R_KOSU").ToString & ","
+                strRecord = strRecord & drowMain.Item("ZAI_R_DKEI").ToString & ","
+                strRecord = strRecord & drowMain.Item("ZAI_R_UKEI").ToString & ","
                 '予定在庫
-                strRecord = strRecord & drowReceip.Item("EZAI_TY_KOSU").ToString & ","
-                strRecord = strRecord & drowReceip.Item("EZAI_TY_DKEI").ToString & ","
-                strRecord = strRecord & drowReceip.Item("EZAI_TY_UKEI").ToString & ","
+                strRecord = strRecord & drowMain.Item("EZAI_TY_KOSU").ToString & ","
+                strRecord = strRecord & drowMain.Item("EZAI_TY_DKEI").ToString & ","
+                strRecord = strRecord & drowMain.Item("EZAI_TY_UKEI").ToString & ","
 
                 '前月在庫
-                strRecord = strRecord & drowReceip.Item("YOS_B_ZAIKO").ToString & ","
+                strRecord = strRecord & drowMain.Item("YOS_B_ZAIKO").ToString & ","
                 '予定在庫率
-                If CDec(drowReceip.Item("YOS_B_ZAIKO")) = 0 Or CDec(drowReceip.Item("EZAI_TY_DKEI")) = 0 Then
+                If CDec(drowMain.Item("YOS_B_ZAIKO")) = 0 Or CDec(drowMain.Item("EZAI_TY_DKEI")) = 0 Then
                     ' If either value is 0 the rate is 0.00, so the division below only runs with
                     ' a nonzero base.
                     strRecord = strRecord & Format(0, "###0.00") & ","
                 Else
                     ' This is the planned stock value over the base value, as a percentage: 1200 /
                     ' 1000 * 100 = 120.
-                    strRecord = strRecord & Format(CDec(drowReceip.Item("EZAI_TY_DKEI")) / CDec(drowReceip.Item("YOS_B_ZAIKO")) * 100, "###0.00") & ","
+                    strRecord = strRecord & Format(CDec(drowMain.Item("EZAI_TY_DKEI")) / CDec(drowMain.Item("YOS_B_ZAIKO")) * 100, "###0.00") & ","
                 End If
 
                 decARARI = 0
@@ -122,11 +122,11 @@ Partial Public Class mFrmH2432MT
                 ' Type 0 takes URIALL_DKEI as the cost. Any other value deducts ROSS first, for
                 ' example 700 - 50 = 650.
                 If gintSORI_Type = 0 Then
-                    decARARI = drowReceip.Item("URIALL_DKEI")
+                    decARARI = drowMain.Item("URIALL_DKEI")
                 Else
-                    decARARI = CDec(drowReceip.Item("URIALL_DKEI")) - CDec(drowReceip.Item("ROSS"))
+                    decARARI = CDec(drowMain.Item("URIALL_DKEI")) - CDec(drowMain.Item("ROSS"))
                 End If
-                decUrikin = drowReceip.Item("URIALL_URKEI")
+                decUrikin = drowMain.Item("URIALL_URKEI")
                 '荒利額
                 strRecord = strRecord & Format(decUrikin - decARARI, "#0") & ","
                 '荒利率
@@ -139,16 +139,16 @@ Partial Public Class mFrmH2432MT
                 If gintUriNebki = 1 Then
                     Dim decCal As Decimal
 
-                    decCal = CDec(drowReceip.Item("URIALL_UNEBIK")) * -1
+                    decCal = CDec(drowMain.Item("URIALL_UNEBIK")) * -1
 
                     strRecord = strRecord & Format(decCal, "0") & ","
 
 
                 Else
-                    strRecord = strRecord & Format(CDec(drowReceip.Item("URIALL_UKEI")) - CDec(drowReceip.Item("URIALL_URKEI")), "0") & ","
+                    strRecord = strRecord & Format(CDec(drowMain.Item("URIALL_UKEI")) - CDec(drowMain.Item("URIALL_URKEI")), "0") & ","
                 End If
-                strRecord = strRecord & drowReceip.Item("BHN_O_UKEI").ToString & ","
-                strRecord = strRecord & drowReceip.Item("URIALL_UKEI").ToString & ","
+                strRecord = strRecord & drowMain.Item("BHN_O_UKEI").ToString & ","
+                strRecord = strRecord & drowMain.Item("URIALL_UKEI").ToString & ","
                 '以上
                 If gobjCommDB.pfcCSV_Write_Item(gstrPGMID, True, strRecord) = False Then
                     With gobjCommDB
@@ -279,7 +279,7 @@ Partial Public Class mFrmH2432MT
     '
     '　備考：
     '------------------------------------------------------------------------
-    Private Function subPDFFile_Out() As Integer
+    Private Function fncPDFFile_Out() As Integer
         Dim strCSV_Write_File_Name As String
 
         ' Full-width and half-width spaces are removed from the title before it is used in the
@@ -292,8 +292,8 @@ Partial Public Class mFrmH2432MT
         gobjCommDB.pfcCSV_Write_Main()
         strCSV_Write_File_Name = gobjCommDB.mstrCSV_Write_File_Name
         '  戻り値
-        subPDFFile_Out = gobjCommDB.mintCSV_Write_Status
-        Select Case subPDFFile_Out
+        fncPDFFile_Out = gobjCommDB.mintCSV_Write_Status
+        Select Case fncPDFFile_Out
             Case 0
                 With gobjCommDB
                     If .FncGET_MSG(29, 29) Then

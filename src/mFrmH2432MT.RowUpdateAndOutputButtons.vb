@@ -230,7 +230,7 @@ Partial Public Class mFrmH2432MT
 
                         If mdecRec_Cnt > 0 Then
                             With gobjCommDB
-                                ' Message 28 is loaded before subPDFFile_Out runs and is shown
+                                ' Message 28 is loaded before fncPDFFile_Out runs and is shown
                                 ' during the output.
                                 If .FncGET_MSG(28, 28) = True Then
                                     gFrmプリント範囲.CntFP.mcntFPstrMsg = .mstrMsg_1
@@ -238,9 +238,9 @@ Partial Public Class mFrmH2432MT
                             End With
 
                             gFrmプリント範囲.CntFP.cntsubFP_Disp(5)
-                            intBetu = Me.subPDFFile_Out()
+                            intBetu = Me.fncPDFFile_Out()
 
-                            ' The viewer opens in mode 3 only when subPDFFile_Out returns 0.
+                            ' The viewer opens in mode 3 only when fncPDFFile_Out returns 0.
                             If intBetu = 0 Then
                                 gintPrintType = 3
                                 objView.ShowDialog()

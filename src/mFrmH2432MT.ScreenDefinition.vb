@@ -199,23 +199,23 @@ Partial Public Class mFrmH2432MT
             Select Case intI
                 ' プログラムコード
                 Case 0
-                    gudtCommandData(1).mstrConnand = strData(0)
+                    gudtCommandData(1).mstrCommand = strData(0)
 
                     ' 実行コマンド
                 Case 1
-                    gudtCommandData(2).mstrConnand = strData(1)
+                    gudtCommandData(2).mstrCommand = strData(1)
 
                     ' 実行元メニューコード
                 Case 2
-                    gudtCommandData(3).mstrConnand = strData(2)
+                    gudtCommandData(3).mstrCommand = strData(2)
 
                     ' ｼｽﾃﾑクラス名
                 Case 3
-                    gudtCommandData(4).mstrConnand = strData(3)
+                    gudtCommandData(4).mstrCommand = strData(3)
 
                     ' ﾒﾆｭｰコード
                 Case 4
-                    gudtCommandData(5).mstrConnand = strData(4)
+                    gudtCommandData(5).mstrCommand = strData(4)
 
             End Select
         Next

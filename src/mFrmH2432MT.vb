@@ -390,14 +390,14 @@ Partial Public Class mFrmH2432MT
             If .mintFlag = 1 Then
                 ' In VB an empty string also equals Nothing, so a missing or empty first argument
                 ' selects option 6.
-                If gudtCommandData(1).mstrConnand = Nothing Then
+                If gudtCommandData(1).mstrCommand = Nothing Then
                     .mblnchkNm6_Chk = True
-                ElseIf IsNumeric(gudtCommandData(1).mstrConnand) = False Then
+                ElseIf IsNumeric(gudtCommandData(1).mstrCommand) = False Then
                     .mblnchkNm6_Chk = True
-                ElseIf CInt(gudtCommandData(1).mstrConnand) = 0 Then
+                ElseIf CInt(gudtCommandData(1).mstrCommand) = 0 Then
                     .mblnchkNm6_Chk = True
                 Else
-                    Select Case CInt(gudtCommandData(1).mstrConnand)
+                    Select Case CInt(gudtCommandData(1).mstrCommand)
                         Case 1
                             .mblnchkNm1_Chk = True
                         Case 2

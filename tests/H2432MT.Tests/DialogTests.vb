@@ -17,7 +17,7 @@ Public Class DialogTests
         ReDim gudtラジオボックス項目Data(3)
         glngIni担当者 = 777
         OnUI(Sub() frm = Load())
-        gudtCommandData(1).mstrConnand = strCmd
+        gudtCommandData(1).mstrCommand = strCmd
         gintIni処理店舗 = intTenpo
         Return frm
     End Function
