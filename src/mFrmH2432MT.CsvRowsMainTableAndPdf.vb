@@ -18,11 +18,9 @@ Partial Public Class mFrmH2432MT
     '------------------------------------------------------------------------
     Private Function fncCSV_Write_Item() As Boolean
         Dim drowMain As DataRow
-        Dim intColCount As Integer
         Dim intCount As Integer
         Dim strRecord As String
 
-        intColCount = gdtbMain.Columns.Count
         intCount = 0  '処理件数
 
         Dim decARARI As Decimal
@@ -280,7 +278,6 @@ Partial Public Class mFrmH2432MT
     '　備考：
     '------------------------------------------------------------------------
     Private Function fncPDFFile_Out() As Integer
-        Dim strCSV_Write_File_Name As String
 
         ' Full-width and half-width spaces are removed from the title before it is used in the
         ' dialog title and the file name.
@@ -290,7 +287,6 @@ Partial Public Class mFrmH2432MT
         gobjCommDB.mstrCSV_Write_Filter = "PDFファイル(*.pdf)|*.PDF"
         gobjCommDB.mstrCSV_Write_Filter_Chk = ".PDF"
         gobjCommDB.pfcCSV_Write_Main()
-        strCSV_Write_File_Name = gobjCommDB.mstrCSV_Write_File_Name
         '  戻り値
         fncPDFFile_Out = gobjCommDB.mintCSV_Write_Status
         Select Case fncPDFFile_Out

@@ -66,7 +66,6 @@ Partial Public Class mFrmH2432MT
 	'備考:
 	'=========================================================================================
 	Private Sub subＣＳＶ書出処理()
-		Dim wMode As String '**追加
 		Dim intRtn As Integer
 
 		With gobjCommDB
@@ -91,7 +90,6 @@ Partial Public Class mFrmH2432MT
 		gobjCommDB.mstrCSV_Write_Filter = "CSVファイル(*.csv)|*.CSV"										'edit preview translate で追加
 		gobjCommDB.mstrCSV_Write_Filter_Chk = ".CSV"
 		gobjCommDB.pfcCSV_Write_Main()
-		wMode = gobjCommDB.mstrCSV_Write_File_Name
 		intRtn = gobjCommDB.mintCSV_Write_Status
 		' Status 0 means a file was chosen, 1 means the user cancelled, 2 is an error, and any
 		' other value is shown with message 20.

@@ -249,9 +249,7 @@ Partial Public Class mFrmH2432MT
                         Else
                             ' With no records, the message is cleared instead of any output being
                             ' made.
-                            With gobjCommDB
-                                gFrmプリント範囲.CntFP.mcntFPstrMsg = ""
-                            End With
+                            gFrmプリント範囲.CntFP.mcntFPstrMsg = ""
                             .CntFP.cntsubFP_Disp(5)
                         End If
                     End If
@@ -273,7 +271,6 @@ Partial Public Class mFrmH2432MT
 
         End With
 
-        e = 0
     End Sub
 
 	'===============================================================================
@@ -281,8 +278,6 @@ Partial Public Class mFrmH2432MT
 	'   注意事項:   なし
 	'-------------------------------------------------------------------------------
 	Private Function fnc実行条件チェック() As Boolean
-		Dim blnResult As Boolean
-		blnResult = True
 		With gFrmプリント範囲
 
 			' An error flag set on the print-range form blocks every output with message 17.
@@ -311,8 +306,7 @@ Partial Public Class mFrmH2432MT
 			End If
 		End With
 
-		' Reached only when both checks pass, so the result is always True here.
-		Return blnResult
+		Return True
 	End Function
 
 End Class

@@ -84,9 +84,7 @@ Partial Public Class mFrmH2432MT
     '項目定義に変換処理
     Private Sub subXml_to_項目Data()
 
-        With ModH2432MT_Main.gudt項目Data(0)
-            ModH2432MT_Main.gudt項目Data(0).mintHome = 14
-        End With
+        ModH2432MT_Main.gudt項目Data(0).mintHome = 14
 
 
         Dim strData() As String
