@@ -3,7 +3,7 @@ Option Explicit On
 
 Imports System.IO
 
-' Issue 5: F8 in the dialog the host shows, the save dialog answered as a user does.
+' F8 in the dialog the host shows, the save dialog answered as a user does.
 Public Class CsvTests
     Private ReadOnly Shift_JIS As System.Text.Encoding = System.Text.Encoding.GetEncoding("Shift_JIS")
 

@@ -4,7 +4,7 @@ Option Explicit On
 Imports System.Globalization
 Imports System.IO
 
-' Issue 3: the print-range dialog, opened by the host form's own Shown handler.
+' The print-range dialog, opened by the host form's own Shown handler.
 Public Class DialogTests
     Private ReadOnly mstrDefFile As String = IniPath & "H2432MT_大分類別商品管理表(シーズン別).xml"
     Private Const MSG17 As String = "入力内容に誤りがあります。確認してください。"

@@ -5,7 +5,7 @@ Imports System.IO
 Imports System.Text
 Imports PdfSharp.Pdf.IO
 
-' Issue 6: the report (print/PDF through mFrmRptPrint) and its printer (Shift+F5).
+' The report (print/PDF through mFrmRptPrint) and its printer (Shift+F5).
 Public Class ReportTests
     Private ReadOnly mstrDefFile As String = IniPath & "H2432MT_大分類別商品管理表(シーズン別).xml"
     Private ReadOnly SJIS As Encoding = Encoding.GetEncoding("Shift_JIS")

@@ -3,7 +3,7 @@ Option Explicit On
 
 Imports System.IO
 
-' Issue 2: the start, through the host form's own Load.
+' The start, through the host form's own Load.
 Public Class StartTests
     Private ReadOnly mstrDefFile As String = IniPath & "H2432MT_大分類別商品管理表(シーズン別).xml"
 
