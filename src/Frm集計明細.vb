@@ -121,7 +121,7 @@ Public Class Frm集計明細
     Private Sub tmr開始_Tick(sender As Object, e As EventArgs) Handles tmr開始.Tick
         tmr開始.Stop()
         gblnCancel = Not fnc集計()
-        Close()
+        Me.DialogResult = DialogResult.OK    'Close は他のモーダル画面にフォーカスがあると Mono で無視される
     End Sub
 
     '集計処理：テーブルごとに KBN 別の合計を読み、出力行（グループ＋明細）に加える

@@ -64,7 +64,8 @@ Public Class mFrmRptPrint
                         mintPage = 0
                         .Print()
                     End With
-                    Me.Close()
+                    'Load の中で閉じるのは DialogResult で（Mono は他のモーダル画面にフォーカスがあると Close を無視する）
+                    Me.DialogResult = DialogResult.OK
                 Case 3  'ＰＤＦ：頁画像をＰＤＦの頁に貼る
                     Using pdf As New PdfDocument
                         For Each bytPNG As Byte() In mctl頁画像.mlstPNG
@@ -77,7 +78,7 @@ Public Class mFrmRptPrint
                         Next
                         pdf.Save(gobjCommDB.mstrCSV_Write_File_Name)
                     End Using
-                    Me.Close()
+                    Me.DialogResult = DialogResult.OK
                 Case Else  'プレビュー
                     Me.Text = gHeaderTitle
                     Me.Bounds = Screen.PrimaryScreen.WorkingArea
@@ -94,7 +95,7 @@ Public Class mFrmRptPrint
         Catch ex As Exception
             gobjCommDB.psbログ出力ERR(gstrPGMID, gHeaderTitle, ex)
             MsgBox(ex.Message)
-            Me.Close()
+            Me.DialogResult = DialogResult.Cancel
         End Try
     End Sub
 

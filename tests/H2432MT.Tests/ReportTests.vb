@@ -35,14 +35,36 @@ Public Class ReportTests
                        End Sub)
     End Sub
 
+    Private Declare Function XOpenDisplay Lib "libX11.so.6" (ByVal name As IntPtr) As IntPtr
+    Private Declare Function XSetInputFocus Lib "libX11.so.6" (ByVal display As IntPtr, ByVal window As IntPtr, ByVal revert As Integer, ByVal time As IntPtr) As Integer
+    Private Declare Function XSync Lib "libX11.so.6" (ByVal display As IntPtr, ByVal discard As Boolean) As Integer
+
+    ' The dialog holds the input focus, as a window manager leaves it: the aggregation and report
+    ' forms must still close themselves. One left open is closed after 30 s, and the test fails.
     <Fact>
     Public Sub F7_writes_a_landscape_PDF_with_a_page_per_15_blocks()
         Dim strPdf As String = Path.GetTempPath() & "H2432MT_report.pdf"
+        Dim blnLeftOpen As Boolean = False
+        Dim sw = Diagnostics.Stopwatch.StartNew()
+        Dim tmr As New Timer With {.Interval = 500}
+        AddHandler tmr.Tick, Sub()
+                                 If sw.Elapsed.TotalSeconds < 30 Then Exit Sub
+                                 For Each f In Application.OpenForms.OfType(Of Form).Where(Function(x) TypeOf x Is Frm集計明細 OrElse TypeOf x Is mFrmRptPrint).ToList
+                                     blnLeftOpen = True : f.DialogResult = DialogResult.Cancel
+                                 Next
+                             End Sub
         File.Delete(strPdf)
         Run(Sub(dlg)
                 AnswerSaveDialog(strPdf)
+                Dim display As IntPtr = XOpenDisplay(IntPtr.Zero)
+                XSetInputFocus(display, dlg.Handle, 2, IntPtr.Zero)
+                XSync(display, False)
+                sw.Restart()
+                tmr.Start()
                 CallPrivate(dlg, "subFkey_Go", 7)
+                tmr.Stop()
             End Sub)
+        Assert.False(blnLeftOpen)
         Assert.Equal(20, gdtbMain.Rows.Count)
         Using pdf = PdfReader.Open(strPdf, PdfDocumentOpenMode.Import)
             Assert.Equal(2, pdf.PageCount)
